@@ -73,7 +73,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub Button2_Click_1(sender As System.Object, e As System.EventArgs)
+    Private Sub Button2_Click_1(sender As System.Object, e As System.EventArgs) Handles Button2.Click
         ' A second click while the scan runs is a stop request. The button stays disabled until
         ' the worker calls Enable_Pallet_Button.
         If CheckBox11.Checked Then
@@ -107,7 +107,7 @@ Partial Public Class Form1
 
 
 #Region "画像のクリア"
-    Private Sub Button5_Click_1(sender As System.Object, e As System.EventArgs)
+    Private Sub Button5_Click_1(sender As System.Object, e As System.EventArgs) Handles Button5.Click
         slide_fname = Nothing
         pic_ht.Clear()
         clear_result()
@@ -116,7 +116,7 @@ Partial Public Class Form1
 #End Region
 
 #Region "グレースケール画像のクリア"
-    Private Sub Button6_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub Button6_Click(sender As System.Object, e As System.EventArgs) Handles Button6.Click
         clear_original()
     End Sub
 
@@ -179,7 +179,7 @@ Partial Public Class Form1
         End If
         Return result
     End Function
-    Private Sub Button10_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub Button10_Click(sender As System.Object, e As System.EventArgs) Handles Button10.Click
         save_bitmap(CType(PictureBox2.Image, Bitmap))
     End Sub
 
@@ -210,7 +210,7 @@ Partial Public Class Form1
         Return idx
     End Function
 
-    Private Sub PictureBox2_MouseDown(sender As Object, e As System.Windows.Forms.MouseEventArgs)
+    Private Sub PictureBox2_MouseDown(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles PictureBox2.MouseDown
         Dim x0 As Integer = e.X
         Dim y0 As Integer = e.Y
         Dim i As Integer = xypos_idx(x0, y0)
@@ -248,13 +248,13 @@ Partial Public Class Form1
 
 #Region "NumericUpDownの値が読み替えられた時のイベント"
 
-    Private Sub NumericUpDown_ValueChanged(sender As Object, e As System.EventArgs)
+    Private Sub NumericUpDown_ValueChanged(sender As Object, e As System.EventArgs) Handles NumericUpDown1.ValueChanged, NumericUpDown2.ValueChanged
         RESULT_W = System.Convert.ToInt32(NumericUpDown2.Value)
         RESULT_H = System.Convert.ToInt32(NumericUpDown1.Value)
         enable_save()
     End Sub
 
-    Private Sub NumericUpDown3_ValueChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub NumericUpDown3_ValueChanged(sender As System.Object, e As System.EventArgs) Handles NumericUpDown3.ValueChanged
         X_DETAIL = System.Convert.ToInt32(NumericUpDown3.Value)
         ' One control drives both values, so X_DETAIL always equals Y_DETAIL.
         Y_DETAIL = System.Convert.ToInt32(NumericUpDown3.Value)
@@ -264,7 +264,7 @@ Partial Public Class Form1
 #End Region
 
 #Region "参照ボタン"
-    Private Sub Button14_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub Button14_Click(sender As System.Object, e As System.EventArgs) Handles Button14.Click
         Dim ofd As OpenFileDialog = New OpenFileDialog()
         ofd.Filter = _
             "JPEG (*.JPG)|*.jpg|All files (*.*)|*.*"
@@ -303,7 +303,7 @@ Partial Public Class Form1
 #End Region
 
 #Region "元になる写真にはどんな色があるのかをしらべる"
-    Private Sub Button13_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub Button13_Click(sender As System.Object, e As System.EventArgs) Handles Button13.Click
         Dim fname As String = TextBox4.Text
         If Not File.Exists(fname) Then
             Exit Sub
@@ -407,7 +407,7 @@ Partial Public Class Form1
         Return color_count
     End Function
 
-    Private Sub Button16_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub Button16_Click(sender As System.Object, e As System.EventArgs) Handles Button16.Click
         If PictureBox5.Image Is Nothing Then
             Exit Sub
         End If
@@ -692,7 +692,7 @@ Partial Public Class Form1
         NumericUpDown10.Enabled = False
     End Sub
 
-    Private Sub Button15_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub Button15_Click(sender As System.Object, e As System.EventArgs) Handles Button15.Click
         ' As with Button2, a click during a build only clears the running flag, and the button
         ' waits disabled for the worker to finish.
         If CheckBox10.Checked Then

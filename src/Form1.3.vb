@@ -11,12 +11,12 @@ Partial Public Class Form1
     ''' Keys are palette Colors. Values are what get_pic_color stores as idx_ht, which get_map_color
     ''' reads as a Hashtable whose key 0 is a slide index.
     ''' </summary>
-    Private pic_ht As System.Collections.Hashtable
+    Private pic_ht As New System.Collections.Hashtable
     ''' <summary>
     ''' Cache keyed by source pixel colour. Each value is the Hashtable returned by get_pic_color,
     ''' so each distinct colour is matched only once per run.
     ''' </summary>
-    Private map_ht As System.Collections.Hashtable
+    Private map_ht As New System.Collections.Hashtable
     Private src_bmp As System.Drawing.Bitmap
     Private bmp_result As System.Drawing.Bitmap
     Private bmp_thumb_result As System.Drawing.Bitmap
@@ -33,12 +33,17 @@ Partial Public Class Form1
     Private result_save As Boolean
     Private thumb_result_save As Boolean
     Private error_message As String
-    Private bmp_result_lock As String
-    Private DispMessageMarshaler As DispMessageDelegate
-    Private SetBmpResultMarshaler As SetBmpResultDelegate
-    Private EnableCreateButtonMarshaler As EnableCreateButtonDelegate
-    Private WriteThumbResultMarshaler As WriteThumbResultDelegate
-    Private IsRunningCreateResultMarshaler As IsRunningCreateResultDelegate
+    Private bmp_result_lock As New Object
+    Private DispMessageMarshaler As DispMessageDelegate = AddressOf disp_mesasge
+    Private SetBmpResultMarshaler As SetBmpResultDelegate = AddressOf Set_bmp_result
+    Private EnableCreateButtonMarshaler As EnableCreateButtonDelegate = AddressOf Enable_Create_Button
+    Private WriteThumbResultMarshaler As WriteThumbResultDelegate = AddressOf write_thumb_result
+    Private IsRunningCreateResultMarshaler As IsRunningCreateResultDelegate = AddressOf Is_Running_Create_Result
+    Private DispPosMarshaler As DispPosDelegate = AddressOf disp_pos
+    Private DrawAndReadPicMarshaler As DrawAndReadPicDelegate = AddressOf draw_and_read_pic
+    Private DrawAndCheckPicMarshaler As DrawAndCheckPicDelegate = AddressOf draw_and_check_pic
+    Private IsRunningCreatePalletMarshaler As IsRunningCreatePalletDelegate = AddressOf Is_Running_Create_Pallet
+    Private EnablePalletButtonMarshaler As EnablePalletButtonDelegate = AddressOf Enable_Pallet_Button
 
     Friend WithEvents TextBox2 As System.Windows.Forms.TextBox
     Friend WithEvents PictureBox1 As System.Windows.Forms.PictureBox
@@ -372,7 +377,7 @@ Partial Public Class Form1
     Private Sub compose_software_name(ByVal bmp As System.Drawing.Bitmap, Optional ByVal font_size As Integer = 14)
     End Sub
 
-    Private Sub Button17_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) '処理を実行します
+    Private Sub Button17_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button17.Click '処理を実行します
         If Me.src_bmp Is Nothing Then
             Return
         End If
@@ -450,7 +455,7 @@ Partial Public Class Form1
         Return ht
     End Function
 
-    Private Sub Button18_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) '色合わせ写真の色数を表示します
+    Private Sub Button18_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button18.Click '色合わせ写真の色数を表示します
         If Me.bmp_result Is Nothing Then
             Exit Sub
         End If
@@ -459,27 +464,27 @@ Partial Public Class Form1
         System.Windows.Forms.MessageBox.Show(String.Format("{0}x{1},{2}色あります", bmp_result.Width, bmp_result.Height, sum), "写真で絵画")
     End Sub
 
-    Private Sub Button19_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) 'マップをクリアします
+    Private Sub Button19_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button19.Click 'マップをクリアします
 
         clear_map_kaiga()
     End Sub
 
-    Private Sub Button20_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) '写真で絵画結果の画像を保存します
+    Private Sub Button20_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button20.Click '写真で絵画結果の画像を保存します
         Dim stats As Boolean = save_bitmap(Me.bmp_result)
         If stats Then
             Me.result_save = False
         End If
     End Sub
 
-    Private Sub Button21_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) '写真の色数を表示します
+    Private Sub Button21_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button21.Click '写真の色数を表示します
         System.Windows.Forms.MessageBox.Show(Me.pic_ht.Count & "色あります", "写真のパレット色")
     End Sub
 
-    Private Sub Button22_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) '原画をクリアします
+    Private Sub Button22_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button22.Click '原画をクリアします
         clear_orginal_kaiga()
     End Sub
 
-    Private Sub Button26_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) '原画の色数を表示します
+    Private Sub Button26_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button26.Click '原画の色数を表示します
         If Me.PictureBox1.Image Is Nothing Then
             Exit Sub
         End If
@@ -488,7 +493,7 @@ Partial Public Class Form1
         System.Windows.Forms.MessageBox.Show(String.Format("{0}x{1},{2}色あります", Me.PictureBox1.Image.Width, Me.PictureBox1.Image.Height, sum), "写真の原画")
     End Sub
 
-    Private Sub Button27_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) '縮小して描画します
+    Private Sub Button27_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button27.Click '縮小して描画します
         If Me.src_bmp Is Nothing Then
             Return
         End If
@@ -516,7 +521,7 @@ Partial Public Class Form1
         Me.PictureBox5.Refresh()
     End Sub
 
-    Private Sub Button23_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) '写真で絵画(サムネイル展開)結果の画像を保存します
+    Private Sub Button23_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button23.Click '写真で絵画(サムネイル展開)結果の画像を保存します
         Dim stats As Boolean = save_bitmap(Me.bmp_thumb_result)
         If stats Then
             Me.thumb_result_save = False
@@ -525,11 +530,11 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub Button28_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) '色合わせ写真をファイルに保存します
+    Private Sub Button28_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button28.Click '色合わせ写真をファイルに保存します
         save_bitmap(Me.src_bmp)
     End Sub
 
-    Private Sub Button29_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) 'BMPファイルを開きます
+    Private Sub Button29_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button29.Click 'BMPファイルを開きます
         Dim filename As String = ""
         Dim ofd As New OpenFileDialog
         ofd.Filter = "BMP (*.BMP)|*.bmp|All files (*.*)|*.*"

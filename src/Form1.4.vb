@@ -49,6 +49,13 @@ Partial Public Class Form1
 
     Private OUTPUT_IMAGE_MAX As Integer
     Private THUMB_CACHE_DIR As String
+    Private Const RESULT_WIDTH As Integer = 400
+    Private Const RESULT_HEIGHT As Integer = 300
+    Private RESULT_W, RESULT_H, X_DETAIL, Y_DETAIL As Integer
+    Private bmp_thumb_size As Integer
+    Private pallet_pos_old As Integer = -1
+    Private pallet_color_old As Color
+    Private art_ht As New Hashtable
 
     Private thr_pallet As Thread 'パレット作成中のスレッド
     Private thr_result As Thread 'ピクチャー検索中のスレッド
@@ -90,7 +97,8 @@ Partial Public Class Form1
     Private Sub Panel_SettingChanged( _
        ByVal sender As System.Object, _
        ByVal e As EventArgs) _
-      Handles NumericUpDown6.ValueChanged, _
+      Handles NumericUpDown4.ValueChanged, _
+              NumericUpDown6.ValueChanged, _
               NumericUpDown7.ValueChanged, _
               NumericUpDown9.ValueChanged, _
               NumericUpDown10.ValueChanged, _
@@ -370,7 +378,7 @@ Partial Public Class Form1
         MyBase.OnHandleDestroyed(e)
     End Sub
 
-    Private Sub PictureBox3_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+    Private Sub PictureBox3_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles PictureBox3.Paint
 
         ' BMP　オブジェクトがない場合は描画しない
         If bmp_result Is Nothing Then
