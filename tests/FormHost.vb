@@ -1,0 +1,135 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Threading
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Runs Form1 as the program starts it (My.Application's OnCreateMainForm) on a UI thread of its
+''' own, in a new working directory, and answers its modal dialogs as a person would.
+''' </summary>
+Public Class FormHost
+    Public ReadOnly Dir As String = Path.Combine(Path.GetTempPath(), "iac_test_" & Guid.NewGuid().ToString("N"))
+    Public Form As Form1
+    ''' <summary>Texts of the message boxes answered so far.</summary>
+    Public ReadOnly Messages As New List(Of String)
+    Private ReadOnly answers As New Queue(Of Action(Of Form))
+    Private timer As Windows.Forms.Timer
+
+    Public Shared Sub Run(body As Action(Of FormHost), Optional dir As String = Nothing)
+        Dim host As New FormHost()
+        If dir IsNot Nothing Then host = New FormHost(dir)
+        Directory.CreateDirectory(host.Dir)
+        Dim err As Exception = Nothing
+        Dim t As New Thread(Sub()
+                                Try
+                                    Directory.SetCurrentDirectory(host.Dir)
+                                    host.Start()
+                                    Try
+                                        body(host)
+                                    Finally
+                                        host.timer.Dispose()
+                                        host.Form.Dispose()
+                                    End Try
+                                Catch ex As Exception
+                                    err = ex
+                                End Try
+                            End Sub)
+        t.SetApartmentState(ApartmentState.STA)
+        t.Start()
+        t.Join()
+        If err IsNot Nothing Then Throw New Exception(err.Message, err)
+    End Sub
+
+    Private Sub New()
+    End Sub
+
+    Private Sub New(dir As String)
+        Me.Dir = dir
+    End Sub
+
+    Private Sub Start()
+        Dim appType As Type = GetType(Form1).Assembly.GetType("ImageAvgColor.My.MyApplication")
+        Dim app As Object = Activator.CreateInstance(appType, True)
+        appType.GetMethod("OnCreateMainForm", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(app, Nothing)
+        Form = CType(appType.GetProperty("MainForm", BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic).GetValue(app, Nothing), Form1)
+        timer = New Windows.Forms.Timer() With {.Interval = 50}
+        AddHandler timer.Tick, AddressOf AnswerDialog
+        timer.Start()
+        Form.Show()
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Queues the answer to the next modal dialog the form opens.</summary>
+    Public Sub Expect(answer As Action(Of Form))
+        answers.Enqueue(answer)
+    End Sub
+
+    Private Sub AnswerDialog(sender As Object, e As EventArgs)
+        For Each f As Form In Application.OpenForms
+            If f Is Form OrElse Not f.Visible OrElse Not f.Modal Then Continue For
+            Dim text As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
+            If text IsNot Nothing Then Messages.Add(CStr(text.GetValue(f)))
+            If answers.Count = 0 Then
+                Messages.Add("unexpected dialog")
+                f.DialogResult = DialogResult.Cancel
+            Else
+                answers.Dequeue()(f)
+            End If
+            Exit For
+        Next
+    End Sub
+
+    ''' <summary>An answer that presses the message box button of that result.</summary>
+    Public Shared Function Press(result As DialogResult) As Action(Of Form)
+        Return Sub(f) f.DialogResult = result
+    End Function
+
+    ''' <summary>An answer that types a file name into a file dialog and presses Open or Save.</summary>
+    Public Shared Function ChooseFile(fileName As String) As Action(Of Form)
+        Return Sub(f)
+                   Dim owner As Object = Field(f, "owner")
+                   CType(Field(owner, "fileNameComboBox"), ComboBox).Text = fileName
+                   CType(Field(owner, "openSaveButton"), Button).PerformClick()
+               End Sub
+    End Function
+
+    Public Shared Function Field(obj As Object, name As String) As Object
+        Dim t As Type = obj.GetType()
+        Do
+            Dim fi As FieldInfo = t.GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public)
+            If fi IsNot Nothing Then Return fi.GetValue(obj)
+            t = t.BaseType
+        Loop
+    End Function
+
+    Public Function Ctl(Of T As Control)(name As String) As T
+        Return CType(Form.Controls.Find(name, True)(0), T)
+    End Function
+
+    Public Sub Click(name As String)
+        Ctl(Of Button)(name).PerformClick()
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Keeps the form's messages flowing until cond holds.</summary>
+    Public Sub WaitUntil(cond As Func(Of Boolean), Optional seconds As Integer = 120)
+        Dim limit As Date = Date.Now.AddSeconds(seconds)
+        While Not cond()
+            If Date.Now > limit Then Throw New TimeoutException("condition not met")
+            Application.DoEvents()
+            Thread.Sleep(5)
+        End While
+    End Sub
+
+    ''' <summary>Writes a solid-colour JPEG photo.</summary>
+    Public Shared Sub WritePhoto(fileName As String, c As Color, Optional w As Integer = 40, Optional h As Integer = 30)
+        Directory.CreateDirectory(Path.GetDirectoryName(fileName))
+        Using bmp As New Bitmap(w, h)
+            Using g As Graphics = Graphics.FromImage(bmp)
+                g.Clear(c)
+            End Using
+            bmp.Save(fileName, Imaging.ImageFormat.Jpeg)
+        End Using
+    End Sub
+End Class
