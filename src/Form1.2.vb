@@ -192,8 +192,8 @@ Partial Public Class Form1
         Dim idx As Integer
         ' Only whole cells count. With RESULT_WIDTH 800 and RESULT_W 30 there are 26 columns and
         ' max_w is 780, so a click at x 790 gives -1.
-        Dim max_w As Integer = RESULT_WIDTH \ RESULT_W * RESULT_W
-        Dim max_h As Integer = RESULT_HEIGHT \ RESULT_H * RESULT_H
+        Dim max_w As Integer = (RESULT_WIDTH \ RESULT_W) * RESULT_W
+        Dim max_h As Integer = (RESULT_HEIGHT \ RESULT_H) * RESULT_H
 
         If x0 >= max_w Then
             Return -1

@@ -40,7 +40,7 @@ Partial Public Class Form1
             Return
         End If
 
-        Dim img_count = RESULT_WIDTH \ RESULT_W * (RESULT_HEIGHT \ RESULT_H)
+        Dim img_count = (RESULT_WIDTH \ RESULT_W) * (RESULT_HEIGHT \ RESULT_H)
         ' Count only. No list, track bar or mosaic state changes.
         If dummy_flag Then
 
