@@ -375,6 +375,14 @@ Partial Public Class Form1
     End Sub
 
     Private Sub compose_software_name(ByVal bmp As System.Drawing.Bitmap, Optional ByVal font_size As Integer = 14)
+        ' The program's name goes in the bottom right corner, inside the picture. PictureBox3_Paint
+        ' may be painting bmp_result meanwhile, so the drawing takes its lock.
+        SyncLock bmp_result_lock
+            Using g As Graphics = Graphics.FromImage(bmp), fnt As New Font(FontFamily.GenericSansSerif, font_size)
+                Dim sz As SizeF = g.MeasureString(ApplicationName, fnt)
+                g.DrawString(ApplicationName, fnt, Brushes.White, Math.Max(0, bmp.Width - sz.Width), Math.Max(0, bmp.Height - sz.Height))
+            End Using
+        End SyncLock
     End Sub
 
     Private Sub Button17_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button17.Click '処理を実行します
