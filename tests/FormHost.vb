@@ -122,14 +122,38 @@ Public Class FormHost
         End While
     End Sub
 
+    ''' <summary>Builds the palette of a photo folder with Button2 and waits for its worker.</summary>
+    Public Sub BuildPalette(folder As String)
+        Ctl(Of TextBox)("TextBox3").Text = folder
+        Click("Button2")
+        WaitUntil(Function() Not Ctl(Of CheckBox)("CheckBox11").Checked)
+    End Sub
+
+    ''' <summary>Loads a source picture with Button13, builds the mosaic with Button15 and waits.</summary>
+    Public Sub BuildMosaic(source As String)
+        Ctl(Of TextBox)("TextBox4").Text = source
+        Click("Button13")
+        Click("Button15")
+        WaitUntil(Function() Not Ctl(Of CheckBox)("CheckBox10").Checked)
+    End Sub
+
     ''' <summary>Writes a solid-colour JPEG photo.</summary>
     Public Shared Sub WritePhoto(fileName As String, c As Color, Optional w As Integer = 40, Optional h As Integer = 30)
+        WritePicture(fileName, Imaging.ImageFormat.Jpeg, w, h, c)
+    End Sub
+
+    ''' <summary>Writes a picture of vertical stripes, one colour each, from left to right.</summary>
+    Public Shared Sub WritePicture(fileName As String, format As Imaging.ImageFormat, w As Integer, h As Integer, ParamArray stripes() As Color)
         Directory.CreateDirectory(Path.GetDirectoryName(fileName))
         Using bmp As New Bitmap(w, h)
             Using g As Graphics = Graphics.FromImage(bmp)
-                g.Clear(c)
+                For i As Integer = 0 To stripes.Length - 1
+                    Using b As New SolidBrush(stripes(i))
+                        g.FillRectangle(b, w * i \ stripes.Length, 0, w, h)
+                    End Using
+                Next
             End Using
-            bmp.Save(fileName, Imaging.ImageFormat.Jpeg)
+            bmp.Save(fileName, format)
         End Using
     End Sub
 End Class
