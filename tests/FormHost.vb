@@ -88,9 +88,24 @@ Public Class FormHost
     ''' <summary>An answer that types a file name into a file dialog and presses Open or Save.</summary>
     Public Shared Function ChooseFile(fileName As String) As Action(Of Form)
         Return Sub(f)
+                   ' Mono's file dialog deadlocks when it closes while its thumbnail thread still
+                   ' works: let that thread finish first, as a person's pause would.
+                   For i As Integer = 1 To 40
+                       Application.DoEvents()
+                       Thread.Sleep(25)
+                   Next
                    Dim owner As Object = Field(f, "owner")
                    CType(Field(owner, "fileNameComboBox"), ComboBox).Text = fileName
                    CType(Field(owner, "openSaveButton"), Button).PerformClick()
+               End Sub
+    End Function
+
+    ''' <summary>An answer that picks a folder in a folder dialog and presses OK.</summary>
+    Public Shared Function ChooseFolder(folder As String) As Action(Of Form)
+        Return Sub(f)
+                   Dim owner As Object = Field(f, "owner")
+                   owner.GetType().GetField("selectedPath", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(owner, folder)
+                   CType(Field(owner, "okButton"), Button).PerformClick()
                End Sub
     End Function
 
@@ -109,6 +124,13 @@ Public Class FormHost
 
     Public Sub Click(name As String)
         Ctl(Of Button)(name).PerformClick()
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Raises a protected On... event method of a control, as the mouse or a link does.</summary>
+    Public Sub Raise(name As String, method As String, e As EventArgs)
+        Dim c As Control = Ctl(Of Control)(name)
+        c.GetType().GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(c, New Object() {e})
         Application.DoEvents()
     End Sub
 
