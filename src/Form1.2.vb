@@ -780,7 +780,8 @@ Partial Public Class Form1
                 If Not SaveFileDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
                     Exit Sub
                 End If
-                bmp_array_fname = System.IO.Path.GetFileNameWithoutExtension(SaveFileDialog1.FileName)
+                ' The sheets go into the folder chosen in the dialog, as save_bitmap's do.
+                bmp_array_fname = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(SaveFileDialog1.FileName), System.IO.Path.GetFileNameWithoutExtension(SaveFileDialog1.FileName))
             Else
                 Try
                     bmp_thumb_result = New Bitmap(bmp_thumb_w, bmp_thumb_h)
