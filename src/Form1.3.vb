@@ -383,6 +383,8 @@ Partial Public Class Form1
                 g.DrawString(ApplicationName, fnt, Brushes.White, Math.Max(0, bmp.Width - sz.Width), Math.Max(0, bmp.Height - sz.Height))
             End Using
         End SyncLock
+        ' The result on screen is painted again, now with the name.
+        If bmp Is bmp_result Then Me.BeginInvoke(New MethodInvoker(AddressOf PictureBox3.Refresh))
     End Sub
 
     Private Sub Button17_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button17.Click '処理を実行します
