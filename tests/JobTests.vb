@@ -14,6 +14,15 @@ Public Class JobTests
         Return folder
     End Function
 
+    ''' <summary>Builds the palette of WritePhotos, then the mosaic of a striped w x hh source picture.</summary>
+    Private Shared Sub BuildMosaicOfPhotos(h As FormHost, w As Integer, hh As Integer, thumbnails As Boolean, ParamArray stripes() As Color)
+        h.BuildPalette(WritePhotos(h.Dir))
+        Dim source As String = Path.Combine(h.Dir, "source.png")
+        FormHost.WritePicture(source, Imaging.ImageFormat.Png, w, hh, stripes)
+        h.Ctl(Of CheckBox)("CheckBox1").Checked = thumbnails
+        h.BuildMosaic(source)
+    End Sub
+
     ''' <summary>True when c is within JPEG's error of want.</summary>
     Friend Shared Function Near(c As Color, want As Color) As Boolean
         Return Math.Abs(CInt(c.R) - want.R) < 12 AndAlso Math.Abs(CInt(c.G) - want.G) < 12 AndAlso Math.Abs(CInt(c.B) - want.B) < 12
@@ -192,10 +201,7 @@ Public Class JobTests
     <Fact>
     Public Sub Job08_ClearLogPalettePhotoResultAndSource()
         FormHost.Run(Sub(h)
-                         h.BuildPalette(WritePhotos(h.Dir))
-                         Dim source As String = Path.Combine(h.Dir, "source.png")
-                         FormHost.WritePicture(source, Imaging.ImageFormat.Png, 8, 6, Color.Red)
-                         h.BuildMosaic(source)
+                         BuildMosaicOfPhotos(h, 8, 6, False, Color.Red)
                          h.Ctl(Of TextBox)("TextBox2").Text = "log"
                          h.Click("Button3")
                          Assert.Equal("", h.Ctl(Of TextBox)("TextBox2").Text)
@@ -216,11 +222,7 @@ Public Class JobTests
     <Fact>
     Public Sub Job09_ColourCountsInMessageBoxes()
         FormHost.Run(Sub(h)
-                         h.BuildPalette(WritePhotos(h.Dir))
-                         Dim source As String = Path.Combine(h.Dir, "source.png")
-                         FormHost.WritePicture(source, Imaging.ImageFormat.Png, 8, 6, Color.Red, Color.Blue)
-                         h.Ctl(Of CheckBox)("CheckBox1").Checked = True
-                         h.BuildMosaic(source)
+                         BuildMosaicOfPhotos(h, 8, 6, True, Color.Red, Color.Blue)
                          For Each b As String In {"Button26", "Button21", "Button16", "Button18", "Button24"}
                              h.Expect(FormHost.Press(DialogResult.OK))
                              h.Click(b)
@@ -261,15 +263,12 @@ Public Class JobTests
     <Fact>
     Public Sub Job11_MosaicIsBuiltFromThePaletteAndCarriesTheName()
         FormHost.Run(Sub(h)
-                         h.BuildPalette(WritePhotos(h.Dir))
-                         Dim source As String = Path.Combine(h.Dir, "source.png")
-                         FormHost.WritePicture(source, Imaging.ImageFormat.Png, 40, 24, Color.Red, Color.Blue)
-                         h.BuildMosaic(source)
+                         BuildMosaicOfPhotos(h, 40, 24, False, Color.Red, Color.Blue)
                          Dim result As Bitmap = CType(FormHost.Field(h.Form, "bmp_result"), Bitmap)
                          Assert.Equal(New Size(40, 24), result.Size)
                          ' top left is a dark red photo's colour, top right a dark blue one's
-                         Assert.True(result.GetPixel(2, 2).R > 90 AndAlso result.GetPixel(2, 2).B < 30, result.GetPixel(2, 2).ToString())
-                         Assert.True(result.GetPixel(37, 2).B > 90 AndAlso result.GetPixel(37, 2).R < 30, result.GetPixel(37, 2).ToString())
+                         Assert.True(Near(result.GetPixel(2, 2), DarkRed))
+                         Assert.True(Near(result.GetPixel(37, 2), DarkBlue))
                          ' the photos are dark: bright pixels are the program's name
                          Dim bright As Integer = 0
                          For y As Integer = 0 To result.Height - 1
@@ -310,11 +309,7 @@ Public Class JobTests
     <Fact>
     Public Sub Job13_SavePicturesAsBmp()
         FormHost.Run(Sub(h)
-                         h.BuildPalette(WritePhotos(h.Dir))
-                         Dim source As String = Path.Combine(h.Dir, "source.png")
-                         FormHost.WritePicture(source, Imaging.ImageFormat.Png, 8, 6, Color.Red)
-                         h.Ctl(Of CheckBox)("CheckBox1").Checked = True
-                         h.BuildMosaic(source)
+                         BuildMosaicOfPhotos(h, 8, 6, True, Color.Red)
                          h.Click("Button9")
                          Dim sizes As New Dictionary(Of String, Size) From {
                              {"Button4", New Size(32, 32)}, {"Button10", New Size(400, 300)}, {"Button20", New Size(8, 6)},
@@ -383,11 +378,7 @@ Public Class JobTests
     <Fact>
     Public Sub Job17_ExitAsksWhileAThumbnailMosaicIsUnsaved()
         FormHost.Run(Sub(h)
-                         h.BuildPalette(WritePhotos(h.Dir))
-                         Dim source As String = Path.Combine(h.Dir, "source.png")
-                         FormHost.WritePicture(source, Imaging.ImageFormat.Png, 4, 3, Color.Red)
-                         h.Ctl(Of CheckBox)("CheckBox1").Checked = True
-                         h.BuildMosaic(source)
+                         BuildMosaicOfPhotos(h, 4, 3, True, Color.Red)
                          h.Expect(FormHost.Press(DialogResult.Cancel))
                          h.Click("Button35")
                          Assert.Equal("結果画像を保存していませんが、終了してもよろしいですか？", h.Messages(0))
