@@ -561,6 +561,8 @@ Partial Class Form1
         '
         'NumericUpDown7
         '
+        ' Its value reaches OUTPUT_IMAGE_MAX through Panel_SettingChanged, which divides by
+        ' NumericUpDown4: so NumericUpDown4 is set first, NumericUpDown9 and 10 after.
         Me.NumericUpDown7.Name = "NumericUpDown7"
         Me.NumericUpDown7.Location = New System.Drawing.Point(130, 380)
         Me.NumericUpDown7.Maximum = New Decimal(New Integer() {20000, 0, 0, 0})
