@@ -159,6 +159,15 @@ Public Class FormHost
         WaitUntil(Function() Not Ctl(Of CheckBox)("CheckBox10").Checked)
     End Sub
 
+    ''' <summary>Writes one solid-colour photo a.jpg, b.jpg, ... per colour into dir/photos and returns that folder.</summary>
+    Public Shared Function WritePhotos(dir As String, ParamArray colours() As Color) As String
+        Dim folder As String = Path.Combine(dir, "photos")
+        For i As Integer = 0 To colours.Length - 1
+            WritePhoto(Path.Combine(folder, ChrW(AscW("a"c) + i) & ".jpg"), colours(i))
+        Next
+        Return folder
+    End Function
+
     ''' <summary>Writes a solid-colour JPEG photo.</summary>
     Public Shared Sub WritePhoto(fileName As String, c As Color, Optional w As Integer = 40, Optional h As Integer = 30)
         WritePicture(fileName, Imaging.ImageFormat.Jpeg, w, h, c)

@@ -7,11 +7,7 @@ Public Class JobTests
 
     ''' <summary>Writes three dark photos into dir/photos and returns that folder.</summary>
     Private Shared Function WritePhotos(dir As String) As String
-        Dim folder As String = Path.Combine(dir, "photos")
-        FormHost.WritePhoto(Path.Combine(folder, "a.jpg"), DarkRed)
-        FormHost.WritePhoto(Path.Combine(folder, "b.jpg"), DarkGreen)
-        FormHost.WritePhoto(Path.Combine(folder, "c.jpg"), DarkBlue)
-        Return folder
+        Return FormHost.WritePhotos(dir, DarkRed, DarkGreen, DarkBlue)
     End Function
 
     ''' <summary>Builds the palette of WritePhotos, then the mosaic of a striped w x hh source picture.</summary>
@@ -181,10 +177,7 @@ Public Class JobTests
     <Fact>
     Public Sub Job07_PaletteRedrawsInBrightnessOrderAndBack()
         FormHost.Run(Sub(h)
-                         Dim folder As String = Path.Combine(h.Dir, "photos")
-                         FormHost.WritePhoto(Path.Combine(folder, "a.jpg"), Color.FromArgb(200, 200, 200))
-                         FormHost.WritePhoto(Path.Combine(folder, "b.jpg"), Color.FromArgb(20, 20, 20))
-                         FormHost.WritePhoto(Path.Combine(folder, "c.jpg"), Color.FromArgb(100, 100, 100))
+                         Dim folder As String = FormHost.WritePhotos(h.Dir, Color.FromArgb(200, 200, 200), Color.FromArgb(20, 20, 20), Color.FromArgb(100, 100, 100))
                          h.BuildPalette(folder)
                          Dim order As CheckBox = h.Ctl(Of CheckBox)("CheckBox6")
                          order.Checked = False

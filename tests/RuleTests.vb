@@ -20,9 +20,7 @@ Public Class RuleTests
     <Fact>
     Public Sub PaletteCacheIsReadBackUnlessARebuildIsAsked()
         FormHost.Run(Sub(h)
-                         Dim folder As String = Path.Combine(h.Dir, "photos")
-                         FormHost.WritePhoto(Path.Combine(folder, "a.jpg"), Color.FromArgb(120, 0, 0))
-                         FormHost.WritePhoto(Path.Combine(folder, "b.jpg"), Color.FromArgb(0, 100, 0))
+                         Dim folder As String = FormHost.WritePhotos(h.Dir, Color.FromArgb(120, 0, 0), Color.FromArgb(0, 100, 0))
                          h.BuildPalette(folder)
                          Dim rgb As String = Path.Combine(folder, "thumb_cache", "a.jpg.rgb")
                          File.WriteAllText(rgb, "1,2,250" & vbCrLf)
@@ -59,10 +57,7 @@ Public Class RuleTests
     <Fact>
     Public Sub ColourMarginWidensTheThumbnailChoice()
         FormHost.Run(Sub(h)
-                         Dim folder As String = Path.Combine(h.Dir, "photos")
-                         FormHost.WritePhoto(Path.Combine(folder, "a.jpg"), Color.FromArgb(200, 0, 0))
-                         FormHost.WritePhoto(Path.Combine(folder, "b.jpg"), Color.FromArgb(160, 0, 0))
-                         FormHost.WritePhoto(Path.Combine(folder, "c.jpg"), Color.FromArgb(0, 0, 200))
+                         Dim folder As String = FormHost.WritePhotos(h.Dir, Color.FromArgb(200, 0, 0), Color.FromArgb(160, 0, 0), Color.FromArgb(0, 0, 200))
                          h.BuildPalette(folder)
                          Dim source As String = Path.Combine(h.Dir, "source.png")
                          FormHost.WritePicture(source, Imaging.ImageFormat.Png, 16, 12, Color.FromArgb(200, 0, 0))
@@ -91,8 +86,7 @@ Public Class RuleTests
     <Fact>
     Public Sub ThumbnailMosaicIsSplitIntoSheetsOnTheChosenBackground()
         FormHost.Run(Sub(h)
-                         Dim folder As String = Path.Combine(h.Dir, "photos")
-                         FormHost.WritePhoto(Path.Combine(folder, "a.jpg"), Color.FromArgb(0, 0, 120))
+                         Dim folder As String = FormHost.WritePhotos(h.Dir, Color.FromArgb(0, 0, 120))
                          h.BuildPalette(folder)
                          h.Ctl(Of CheckBox)("CheckBox1").Checked = True
                          h.Ctl(Of CheckBox)("CheckBox12").Checked = True
@@ -129,8 +123,7 @@ Public Class RuleTests
     <Fact>
     Public Sub ExitWhileBuildingAsksAndASecondClickStopsTheBuild()
         FormHost.Run(Sub(h)
-                         Dim folder As String = Path.Combine(h.Dir, "photos")
-                         FormHost.WritePhoto(Path.Combine(folder, "a.jpg"), Color.FromArgb(0, 0, 120))
+                         Dim folder As String = FormHost.WritePhotos(h.Dir, Color.FromArgb(0, 0, 120))
                          h.BuildPalette(folder)
                          Dim source As String = Path.Combine(h.Dir, "source.png")
                          FormHost.WritePicture(source, Imaging.ImageFormat.Png, 200, 150, Color.Blue)
