@@ -261,9 +261,10 @@ Partial Public Class Form1
 
                 ' The values of each colour's table are file indices. They fill slide_pos in
                 ' ascending brightness, and within one colour in the table's own enumeration
-                ' order.
+                ' order. seq_pic counts every value; only those that fit are written, so a
+                ' surplus reaches the count check below.
                 For Each tmp_key In tmp_ht_keys.Values
-                    slide_pos(seq_pic) = tmp_key
+                    If seq_pic < slide_pos.Length Then slide_pos(seq_pic) = tmp_key
                     seq_pic += 1
                 Next
             Next

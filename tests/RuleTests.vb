@@ -34,6 +34,26 @@ Public Class RuleTests
     End Sub
 
     <Fact>
+    Public Sub BrightnessOrderAfterAGrayPhotoFallsBackToFileNameOrder()
+        FormHost.Run(Sub(h)
+                         ' Grays 60 and 6 come first in file-name order, never in brightness order; the
+                         ' last cell drawn holds the black position marker.
+                         Dim folder As String = FormHost.WritePhotos(h.Dir, Color.FromArgb(200, 0, 0), Color.FromArgb(0, 0, 60), Color.FromArgb(0, 120, 0))
+                         h.BuildPalette(folder)
+                         h.Ctl(Of CheckBox)("CheckBox8").Checked = True
+                         h.Click("Button8")
+                         h.Expect(FormHost.Press(DialogResult.OK))
+                         Dim order As CheckBox = h.Ctl(Of CheckBox)("CheckBox6")
+                         order.Checked = False
+                         Assert.Contains("安全のためファイル名順に並び替えます", Assert.Single(h.Messages))
+                         Assert.True(h.Form.Visible)
+                         Assert.True(order.Checked)
+                         Assert.True(JobTests.Near(JobTests.Cell(h, 0), Color.FromArgb(60, 60, 60)))
+                         Assert.True(JobTests.Near(JobTests.Cell(h, 1), Color.FromArgb(6, 6, 6)))
+                     End Sub)
+    End Sub
+
+    <Fact>
     Public Sub PaletteBuildReportsAMissingFolderAndStopsOnASecondClick()
         FormHost.Run(Sub(h)
                          h.Ctl(Of TextBox)("TextBox3").Text = Path.Combine(h.Dir, "none")
