@@ -63,8 +63,8 @@ Partial Public Class Form1
             End If
 
         Next
-        ' This restores Button2, clears CheckBox11 and re-enables Button15 on every way out of the
-        ' loop, including cancel and failure.
+        ' This restores Button2, clears CheckBox11 and re-enables Button15, Button5 and CheckBox7
+        ' on every way out of the loop, including cancel and failure.
         Try
             Me.Invoke(EnablePalletButtonMarshaler)
         Catch ex As Exception
@@ -91,8 +91,9 @@ Partial Public Class Form1
             Button2.Text = "パレット生成を中断"
             CheckBox11.Checked = True
             ' Button15 is disabled so a result build cannot start while the cache is being
-            ' written.
+            ' written, and Button5 and CheckBox7 so the worker's slide_fname is not dropped.
             Button15.Enabled = False
+            Button5.Enabled = False : CheckBox7.Enabled = False
             ' The size is read here, before the thread starts, so the whole run uses one thumbnail
             ' size.
             bmp_thumb_size = System.Convert.ToInt32(NumericUpDown4.Value)
@@ -635,6 +636,7 @@ Partial Public Class Form1
         Button2.Enabled = True
         CheckBox11.Checked = False
         Button15.Enabled = True
+        Button5.Enabled = True : CheckBox7.Enabled = True
     End Sub
 
     Public Sub Enable_Create_Button()
