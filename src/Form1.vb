@@ -249,7 +249,7 @@ Partial Public Class Form1
         Me.NumericUpDown4.Value = CInt(ht.Item("thumb.size.int"))
         Me.CheckBox9.Checked = CBool(ht.Item("thumb.aspect.bool"))
         Me.TextBox5.Text = CStr(ht.Item("pallet.cachedir.str"))
-        Me.CheckBox5.Checked = CBool(ht.Item("pallet.overwrite.bool"))
+        Me.CheckBox3.Checked = CBool(ht.Item("pallet.overwrite.bool"))
         Me.CheckBox8.Checked = CBool(ht.Item("pallet.gray.bool"))
         Me.CheckBox5.Checked = CBool(ht.Item("pallet.disppic.bool"))
         Me.CheckBox7.Checked = CBool(ht.Item("pallet.thumbcolor.bool"))
@@ -326,7 +326,7 @@ Partial Public Class Form1
         ht.Item("thumb.size.int") = Me.NumericUpDown4.Value
         ht.Item("thumb.aspect.bool") = CBool(Me.CheckBox9.Checked)
         ht.Item("pallet.cachedir.str") = CStr(Me.TextBox5.Text)
-        ht.Item("pallet.overwrite.bool") = CBool(Me.CheckBox5.Checked)
+        ht.Item("pallet.overwrite.bool") = CBool(Me.CheckBox3.Checked)
         ht.Item("pallet.gray.bool") = CBool(Me.CheckBox8.Checked)
         ht.Item("pallet.disppic.bool") = CBool(Me.CheckBox5.Checked)
         ht.Item("pallet.thumbcolor.bool") = CBool(Me.CheckBox7.Checked)

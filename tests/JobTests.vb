@@ -50,6 +50,7 @@ Public Class JobTests
                          h.Ctl(Of NumericUpDown)("NumericUpDown4").Value = 48
                          h.Ctl(Of CheckBox)("CheckBox9").Checked = True
                          h.Ctl(Of TextBox)("TextBox5").Text = "cache2"
+                         h.Ctl(Of CheckBox)("CheckBox3").Checked = True
                          h.Ctl(Of CheckBox)("CheckBox5").Checked = True
                          h.Ctl(Of CheckBox)("CheckBox8").Checked = True
                          h.Ctl(Of CheckBox)("CheckBox7").Checked = True
@@ -82,6 +83,7 @@ Public Class JobTests
                          Assert.Equal(48D, h.Ctl(Of NumericUpDown)("NumericUpDown4").Value)
                          Assert.True(h.Ctl(Of CheckBox)("CheckBox9").Checked)
                          Assert.Equal("cache2", h.Ctl(Of TextBox)("TextBox5").Text)
+                         Assert.True(h.Ctl(Of CheckBox)("CheckBox3").Checked)
                          Assert.True(h.Ctl(Of CheckBox)("CheckBox5").Checked)
                          Assert.True(h.Ctl(Of CheckBox)("CheckBox8").Checked)
                          Assert.True(h.Ctl(Of CheckBox)("CheckBox7").Checked)
