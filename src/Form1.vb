@@ -418,6 +418,10 @@ Partial Public Class Form1
         ' Static, so the position survives between clicks. It is clamped to 0..last index of
         ' slide_fname below.
         Static spin_idx As Integer = 0
+        ' There is nothing to browse before a scan, or after one of a folder with no photos.
+        If (slide_fname Is Nothing OrElse slide_fname.Length = 0) Then
+            Return
+        End If
 
         Dim cc As Button
         ' The track bar shares this handler. It loads its own value and then acts like Button9,

@@ -157,6 +157,8 @@ Public Class JobTests
     <Fact>
     Public Sub Job06_BrowsePhotosWithButtonsAndPaletteClicks()
         FormHost.Run(Sub(h)
+                         h.Click("Button8")
+                         Assert.Equal(0, h.Ctl(Of TrackBar)("TrackBar1").Value)
                          h.BuildPalette(WritePhotos(h.Dir))
                          Dim photo As Func(Of Color) = Function() CType(h.Ctl(Of PictureBox)("PictureBox1").Image, Bitmap).GetPixel(5, 5)
                          h.Click("Button8")
