@@ -517,13 +517,9 @@ Partial Public Class Form1
         ' The cached thumbnail is used only when CheckBox4 is checked and the file exists.
         ' Otherwise the thumbnail is rebuilt from the photo, with CheckBox9 choosing gray.
         If use_flag And IO.File.Exists(thumb_fname) Then
-            Dim fs As FileStream = New FileStream(thumb_fname, FileMode.Open, FileAccess.Read)
-            disp_bmp = DirectCast(Bitmap.FromStream(fs), Bitmap)
-            fs.Close()
+            disp_bmp = read_bitmap(thumb_fname)
         Else
-            Dim fs2 As FileStream = New FileStream(fname, FileMode.Open, FileAccess.Read)
-            Dim bmp2 As Bitmap = DirectCast(Bitmap.FromStream(fs2), Bitmap)
-            fs2.Close()
+            Dim bmp2 As Bitmap = read_bitmap(fname)
             Dim use_gray_flag As Boolean = CheckBox9.Checked
             disp_bmp = DirectCast(get_thumbnail_image(bmp2, bmp_thumb_size, use_gray_flag), Bitmap)
             bmp2.Dispose() : bmp2 = Nothing

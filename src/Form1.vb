@@ -738,9 +738,7 @@ Partial Public Class Form1
             If (Not Me.CheckBox5.Checked) Then fname = tmp_fname
         End If
 
-        Dim fs As New FileStream(fname, FileMode.Open, FileAccess.Read)
-        picbox.Image = System.Drawing.Image.FromStream(fs)
-        fs.Close()
+        picbox.Image = read_bitmap(fname)
         picbox.Refresh()
 
     End Sub
@@ -749,12 +747,13 @@ Partial Public Class Form1
 
         read_bitmap = Nothing
 
-        Dim fs As New FileStream(fname, FileMode.Open, FileAccess.Read)
-        Dim img As System.Drawing.Image = Image.FromStream(fs)
-        fs.Close()
-        read_bitmap = New Bitmap(img)
-        img.Dispose()
-        img = Nothing
+        ' The stream stays open until the copy is made, and is closed even when decoding throws.
+        Using fs As New FileStream(fname, FileMode.Open, FileAccess.Read)
+            Dim img As System.Drawing.Image = Image.FromStream(fs)
+            read_bitmap = New Bitmap(img)
+            img.Dispose()
+            img = Nothing
+        End Using
 
         Return read_bitmap
 
