@@ -543,6 +543,8 @@ Partial Public Class Form1
             Dim oy As Integer = Int((hh - bmp_h) / 2)
 
             g.DrawImage(disp_bmp, x0 * ww + ox, y0 * hh + oy, bmp_w, bmp_h)
+            brush.Dispose()
+            g.Dispose()
         Else
             Dim ox As Integer = Int((ww - bmp_w) / 2)
             Dim oy As Integer = Int((hh - bmp_h) / 2)
@@ -591,6 +593,8 @@ Partial Public Class Form1
             Dim brush As SolidBrush = New SolidBrush(c)
 
             g.FillRectangle(brush, x0 * bmp_thumb_size, y0 * bmp_thumb_size, bmp_thumb_size, bmp_thumb_size)
+            brush.Dispose()
+            g.Dispose()
         Else
             ' Out-of-range pixels are dropped by the empty Catch, so this method always returns
             ' True.
