@@ -173,6 +173,7 @@ Partial Public Class Form1
                     result = True
                 Next
             Catch ex As Exception
+                result = False
                 MsgBox("保存に失敗しました。" & vbNewLine & _
                      "理由：" & ex.Message)
             End Try

@@ -208,7 +208,7 @@ Partial Public Class Form1
                     Me.compose_software_name(bmp_thumb_result, 400)
                     Try
                         ' Files are named fname_0.bmp, fname_1.bmp and so on. array_idx advances
-                        ' only when thumbnails are saved.
+                        ' once per sheet, here or in the Else below.
                         Dim fname As String = Me.bmp_array_fname & "_" & array_idx & ".bmp"
                         bmp_thumb_result.Save(fname, System.Drawing.Imaging.ImageFormat.Bmp)
                         array_idx += 1
@@ -227,6 +227,8 @@ Partial Public Class Form1
                         ' An error while saving stops before any later sheet is drawn.
                         Return error_flag
                     End If
+                Else
+                    array_idx += 1
                 End If
             Next row_sheet
         Next col_sheet

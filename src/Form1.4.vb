@@ -197,9 +197,9 @@ Partial Public Class Form1
             Me.CheckBox6.Text = "明るさ順"
         Else
             ' On a count mismatch sort_pos_by_color sets Checked back to True, which re-enters
-            ' this handler before this call returns.
+            ' this handler before this call returns, and that call's caption is kept.
             sort_pos_by_color()
-            Me.CheckBox6.Text = "ファイル名順"
+            If Not Me.CheckBox6.Checked Then Me.CheckBox6.Text = "ファイル名順"
         End If
 
         Me.CheckBox6.Refresh()
