@@ -460,10 +460,10 @@ Partial Public Class Form1
         Dim n As Integer
         Dim rnd As Random = New Random()
         If rgb_count > 1 Then
-            ' Random.Next excludes its upper bound, so with 3 entries n is 0 or 1. The result of
+            ' Random.Next excludes its upper bound, so with 3 entries n is 0, 1 or 2. The result of
             ' Next is then used as a key, so the inner tables are expected to be keyed 0, 1, 2 and
             ' so on.
-            n = rnd.Next(0, rgb_count - 1)
+            n = rnd.Next(0, rgb_count)
         Else
             n = 0
         End If
@@ -478,7 +478,7 @@ Partial Public Class Form1
         Dim f_count As Integer = ht.Count
 
         If f_count > 1 Then
-            n = rnd.Next(0, f_count - 1)
+            n = rnd.Next(0, f_count)
         Else
             n = 0
         End If

@@ -96,7 +96,7 @@ Public Class RuleTests
                          h.Ctl(Of NumericUpDown)("NumericUpDown6").Value = 0
                          h.BuildMosaic(source)
                          Assert.Equal(0, count(Color.FromArgb(160, 0, 0)))
-                         h.Ctl(Of NumericUpDown)("NumericUpDown6").Value = 100
+                         h.Ctl(Of NumericUpDown)("NumericUpDown6").Value = 20
                          h.BuildMosaic(source)
                          Assert.True(count(Color.FromArgb(160, 0, 0)) > 0)
                          Assert.Equal(0, count(Color.FromArgb(0, 0, 200)))
