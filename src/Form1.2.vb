@@ -163,7 +163,7 @@ Partial Public Class Form1
                     Dim dname As String = System.IO.Path.GetDirectoryName(SaveFileDialog1.FileName)
                     ' Sheets are saved as name_0.bmp, name_1.bmp and so on. Files written before a
                     ' failure remain on disk.
-                    Dim full_fname As String = System.IO.Path.Combine(dname, fname & "_" & CType(i, String) & ".bmp")
+                    Dim full_fname As String = System.IO.Path.Combine(dname, fname & "_" & i & ".bmp")
                     bmp(i).Save(full_fname, System.Drawing.Imaging.ImageFormat.Bmp)
 
                     If Not System.IO.File.Exists(full_fname) Then

@@ -136,17 +136,15 @@ Partial Public Class Form1
                     Me.bmp_thumb_result = New Bitmap(bmp_array_width, bmp_array_height)
                 End If
                 Dim art_fname As String = ""
-                Dim offset_y_v As Object = col_sheet * bmp_array_picture_y
-                Dim offset_y As Integer = offset_y_v
-                Dim end_y As Integer = offset_y_v + bmp_array_picture_y - 1
+                Dim offset_y As Integer = col_sheet * bmp_array_picture_y
+                Dim end_y As Integer = offset_y + bmp_array_picture_y - 1
 
                 For y As Integer = offset_y To end_y
 
                     Dim t1 As Integer = Environment.TickCount
-                    Dim offset_x As Object = row_sheet * bmp_array_picture_x
-                    Dim offset_x_int As Integer = offset_x
+                    Dim offset_x As Integer = row_sheet * bmp_array_picture_x
                     Dim end_x As Integer = offset_x + bmp_array_picture_x - 1
-                    For x As Integer = offset_x_int To end_x
+                    For x As Integer = offset_x To end_x
                         Try
                             ' The form is asked once per pixel whether the run is still active.
                             ' False stops the drawing, and a failed Invoke leaves the previous
@@ -349,7 +347,7 @@ Partial Public Class Form1
         Else
             Try
                 Dim strs(0) As String
-                strs(0) = String.Format("合計所要時間は{0}秒でした", CDbl((t2 - t1)) / 1000)
+                strs(0) = String.Format("合計所要時間は{0}秒でした", (t2 - t1) / 1000)
                 Me.Invoke(DispMessageMarshaler, strs)
             Catch ex As Exception
 
@@ -420,8 +418,6 @@ Partial Public Class Form1
     ''' returns Nothing, which get_map_color turns into Black.
     ''' </summary>
     Private Function get_pic_color(ByVal art_c As System.Drawing.Color) As System.Collections.Hashtable
-        Dim color_idx As Integer = -1
-        Dim avg_c As System.Drawing.Color = System.Drawing.Color.Black
         Dim distance(Me.pic_ht.Count - 1) As Integer
         Dim ps(Me.pic_ht.Count - 1) As picture_struct
         Dim ct As Integer = 0
@@ -449,7 +445,6 @@ Partial Public Class Form1
             ' colours tied with the nearest are kept.
             range = Math.Sqrt((255 * Me.NumericUpDown6.Value / 100) ^ 2 * 3)
         End If
-        avg_c = ps(0).c
         Dim min_distance As Integer = ps(0).distance
         'RGBの3軸の要素全てがこの範囲にある色を選択
         ct = 0

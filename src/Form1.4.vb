@@ -147,10 +147,10 @@ Partial Public Class Form1
             End If
 
             If flag Then
-                Dim src_w, src_h, unit_bunkatsu, tmp_px, src_h_px As Integer
-                Dim dst_w, dst_h As Object
-                Dim x_unit As Object
-                Dim y_unit As Object
+                Dim src_w, src_h, unit_bunkatsu, src_w_px, src_h_px As Integer
+                Dim dst_w, dst_h As Integer
+                Dim x_unit As Integer
+                Dim y_unit As Integer
 
                 ' The output count is only worked out once a source image is loaded.
                 If Not src_bmp Is Nothing Then
@@ -158,7 +158,7 @@ Partial Public Class Form1
                     src_h = src_bmp.Height
 
                     unit_bunkatsu = Convert.ToInt32(NumericUpDown4.Value)
-                    tmp_px = src_w * unit_bunkatsu
+                    src_w_px = src_w * unit_bunkatsu
                     src_h_px = src_h * unit_bunkatsu
                     dst_w = Convert.ToInt32(NumericUpDown10.Value)
                     dst_h = Convert.ToInt32(NumericUpDown9.Value)
@@ -168,10 +168,10 @@ Partial Public Class Form1
 
                     ' The piece size cancels out, so this is Ceiling(src_w / NumericUpDown10). A
                     ' 101px wide source with 10 gives 10.1, shown as 11.
-                    Dim tmp0 As Object = Math.Ceiling(tmp_px / x_unit)
-                    Dim tmp1 As Object = Math.Ceiling(src_h_px / y_unit)
+                    Dim sheet_x As Double = Math.Ceiling(src_w_px / x_unit)
+                    Dim sheet_y As Double = Math.Ceiling(src_h_px / y_unit)
 
-                    Label51.Text = "出力個数：横" & tmp0 & "個x縦" & tmp1 & "個"
+                    Label51.Text = "出力個数：横" & sheet_x & "個x縦" & sheet_y & "個"
                 End If
             End If
         End If

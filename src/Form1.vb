@@ -321,26 +321,26 @@ Partial Public Class Form1
 
         ' Keys must match get_ini_keys and load_profile exactly or the value is not saved or
         ' restored.
-        ht.Item("pic.path.str") = CStr(Me.TextBox3.Text)
-        ht.Item("pic.subdir.bool") = CBool(Me.CheckBox2.Checked)
+        ht.Item("pic.path.str") = Me.TextBox3.Text
+        ht.Item("pic.subdir.bool") = Me.CheckBox2.Checked
         ht.Item("thumb.size.int") = Me.NumericUpDown4.Value
-        ht.Item("thumb.aspect.bool") = CBool(Me.CheckBox9.Checked)
-        ht.Item("pallet.cachedir.str") = CStr(Me.TextBox5.Text)
-        ht.Item("pallet.overwrite.bool") = CBool(Me.CheckBox3.Checked)
-        ht.Item("pallet.gray.bool") = CBool(Me.CheckBox8.Checked)
-        ht.Item("pallet.disppic.bool") = CBool(Me.CheckBox5.Checked)
-        ht.Item("pallet.thumbcolor.bool") = CBool(Me.CheckBox7.Checked)
+        ht.Item("thumb.aspect.bool") = Me.CheckBox9.Checked
+        ht.Item("pallet.cachedir.str") = Me.TextBox5.Text
+        ht.Item("pallet.overwrite.bool") = Me.CheckBox3.Checked
+        ht.Item("pallet.gray.bool") = Me.CheckBox8.Checked
+        ht.Item("pallet.disppic.bool") = Me.CheckBox5.Checked
+        ht.Item("pallet.thumbcolor.bool") = Me.CheckBox7.Checked
         ht.Item("pallet.checkwidth.int") = Me.NumericUpDown3.Value
         ht.Item("pallet.height.int") = Me.NumericUpDown1.Value
         ht.Item("pallet.width.int") = Me.NumericUpDown2.Value
-        ht.Item("art.fname.str") = CStr(Me.TextBox4.Text)
-        ht.Item("art.pic.bool") = CBool(Me.CheckBox1.Checked)
-        ht.Item("art.cache.bool") = CBool(Me.CheckBox4.Checked)
+        ht.Item("art.fname.str") = Me.TextBox4.Text
+        ht.Item("art.pic.bool") = Me.CheckBox1.Checked
+        ht.Item("art.cache.bool") = Me.CheckBox4.Checked
         ht.Item("art.thumbsize.int") = Me.NumericUpDown5.Value
         ht.Item("art.colormargin.int") = Me.NumericUpDown6.Value
         ht.Item("art.height.int") = Me.NumericUpDown9.Value
         ht.Item("art.width.int") = Me.NumericUpDown10.Value
-        ht.Item("art.divflag.bool") = CBool(Me.CheckBox12.Checked)
+        ht.Item("art.divflag.bool") = Me.CheckBox12.Checked
 
         ' NumericUpDown values are stored as Decimal; load_profile converts them back with CInt.
         ht.Item("art.imagemax.int") = NumericUpDown7.Value
@@ -839,11 +839,11 @@ Partial Public Class Form1
         Dim fs As FileStream
         ' One line of "R,G,B", for example "128,64,0". Alpha is not stored, and File.Create
         ' overwrites any earlier file.
-        Dim tmp_str As String = String.Format("{0},{1},{2}", CInt(c.R), CInt(c.G), CInt(c.B))
+        Dim tmp_str As String = String.Format("{0},{1},{2}", c.R, c.G, c.B)
         Dim sw As StreamWriter
 
         fs = File.Create(fname)
-        sw = New StreamWriter(CType(fs, Stream))
+        sw = New StreamWriter(fs)
         sw.WriteLine(tmp_str)
         sw.Flush()
         sw.Close()
