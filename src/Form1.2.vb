@@ -192,8 +192,8 @@ Partial Public Class Form1
         Dim x_idx As Integer
         Dim y_idx As Integer
         Dim idx As Integer
-        ' Only whole cells count. With RESULT_WIDTH 800 and RESULT_W 30 there are 26 columns and
-        ' max_w is 780, so a click at x 790 gives -1.
+        ' Only whole cells count. With RESULT_WIDTH 400 and RESULT_W 30 there are 13 columns and
+        ' max_w is 390, so a click at x 395 gives -1.
         Dim max_w As Integer = (RESULT_WIDTH \ RESULT_W) * RESULT_W
         Dim max_h As Integer = (RESULT_HEIGHT \ RESULT_H) * RESULT_H
 
@@ -206,8 +206,8 @@ Partial Public Class Form1
 
         y_idx = y0 \ RESULT_H
         x_idx = x0 \ RESULT_W
-        ' The index is row-major. With 26 columns and RESULT_H 30, a click at (65, 40) gives row
-        ' 1, column 2, idx 28.
+        ' The index is row-major. With 13 columns and RESULT_H 30, a click at (65, 40) gives row
+        ' 1, column 2, idx 15.
         idx = y_idx * (RESULT_WIDTH \ RESULT_W) + x_idx
         Return idx
     End Function
@@ -428,8 +428,8 @@ Partial Public Class Form1
             Dim ht As Hashtable = DirectCast(pic_ht(pic_color), Hashtable)
             Dim text As String = ""
             For Each key As Object In ht.Keys
-                Dim idx As Integer = CType(key, Integer)
-                Dim cnt As Integer = CType(ht(key), Integer)
+                Dim seq As Integer = CType(key, Integer)
+                Dim idx As Integer = CType(ht(key), Integer)
 
                 If text <> "" Then
                     text &= vbNewLine
@@ -438,7 +438,7 @@ Partial Public Class Form1
 
                 ' The inner value, not the key, is the position in slide_fname. Hashtable order is
                 ' unspecified, so the line order of this list can change between runs.
-                text &= String.Format("{0}:{1}", idx, slide_fname(cnt))
+                text &= String.Format("{0}:{1}", seq, slide_fname(idx))
             Next
             disp_text(text)
         Else
@@ -516,13 +516,12 @@ Partial Public Class Form1
 
 
         ' The cached thumbnail is used only when CheckBox4 is checked and the file exists.
-        ' Otherwise the thumbnail is rebuilt from the photo, with CheckBox9 choosing gray.
+        ' Otherwise the thumbnail is rebuilt from the photo, with CheckBox9 keeping the aspect ratio.
         If use_flag And IO.File.Exists(thumb_fname) Then
             disp_bmp = read_bitmap(thumb_fname)
         Else
             Dim bmp2 As Bitmap = read_bitmap(fname)
-            Dim use_gray_flag As Boolean = CheckBox9.Checked
-            disp_bmp = DirectCast(get_thumbnail_image(bmp2, bmp_thumb_size, use_gray_flag), Bitmap)
+            disp_bmp = DirectCast(get_thumbnail_image(bmp2, bmp_thumb_size, CheckBox9.Checked), Bitmap)
             bmp2.Dispose() : bmp2 = Nothing
         End If
 
@@ -620,7 +619,7 @@ Partial Public Class Form1
 
 #End Region
 
-#Region "状態不明だったイベント"
+#Region "実行中かどうか"
 
     Public Function Is_Running_Create_Pallet() As Boolean
         Return CheckBox11.Checked

@@ -8,13 +8,13 @@ Partial Public Class Form1
     Private slide_fname() As String
     Private slide_pos() As Integer
     ''' <summary>
-    ''' Keys are palette Colors. Values are what get_pic_color stores as idx_ht, which get_map_color
-    ''' reads as a Hashtable whose key 0 is a slide index.
+    ''' Keys are palette Colors. Values are what get_pic_candidates stores as idx_ht, which
+    ''' get_map_color reads as a Hashtable whose key 0 is a slide index.
     ''' </summary>
     Private pic_ht As New System.Collections.Hashtable
     ''' <summary>
-    ''' Cache keyed by source pixel colour. Each value is the Hashtable returned by get_pic_color,
-    ''' so each distinct colour is matched only once per run.
+    ''' Cache keyed by source pixel colour. Each value is the Hashtable returned by
+    ''' get_pic_candidates, so each distinct colour is matched only once per run.
     ''' </summary>
     Private map_ht As New System.Collections.Hashtable
     Private src_bmp As System.Drawing.Bitmap
@@ -94,7 +94,7 @@ Partial Public Class Form1
             error_flag = True
         End Try
         If Not map_ht.ContainsKey(art_color) Then
-            map_ht.Item(art_color) = get_pic_color(art_color)
+            map_ht.Item(art_color) = get_pic_candidates(art_color)
         End If
 
         pic_color = get_map_color(map_ht.Item(art_color))
@@ -417,7 +417,7 @@ Partial Public Class Form1
     ''' within range of the nearest one. Keys are 0..n-1 in ascending distance. An empty palette
     ''' returns Nothing, which get_map_color turns into Black.
     ''' </summary>
-    Private Function get_pic_color(ByVal art_c As System.Drawing.Color) As System.Collections.Hashtable
+    Private Function get_pic_candidates(ByVal art_c As System.Drawing.Color) As System.Collections.Hashtable
         Dim distance(Me.pic_ht.Count - 1) As Integer
         Dim ps(Me.pic_ht.Count - 1) As picture_struct
         Dim ct As Integer = 0

@@ -38,11 +38,10 @@ Partial Public Class Form1
     End Structure
 
     ''' <summary>
-    ''' In sort_pos_by_color the argb field holds the length of the RGB vector (0 to 442), not a
-    ''' packed ARGB value.
+    ''' In sort_pos_by_color the brightness field holds the length of the RGB vector (0 to 442).
     ''' </summary>
     Public Structure color_struct
-        Dim argb As Integer
+        Dim brightness As Integer
         Dim c As Color
         Dim ht As Hashtable
     End Structure
@@ -235,10 +234,10 @@ Partial Public Class Form1
             c = tmp_key
             ' Brightness is the distance from black, rounded to Integer. White (255,255,255) gives
             ' 442, pure red 255, black 0.
-            tmp_pic(seq_pic).argb = Math.Sqrt(Math.Pow(CInt(c.R), 2) + Math.Pow(CInt(c.G), 2) + Math.Pow(CInt(c.B), 2))
+            tmp_pic(seq_pic).brightness = Math.Sqrt(Math.Pow(CInt(c.R), 2) + Math.Pow(CInt(c.G), 2) + Math.Pow(CInt(c.B), 2))
             tmp_pic(seq_pic).c = c
             tmp_pic(seq_pic).ht = pic_ht.Item(tmp_key)
-            tmp_color_data(seq_pic) = tmp_pic(seq_pic).argb
+            tmp_color_data(seq_pic) = tmp_pic(seq_pic).brightness
 
             seq_pic += 1
         Next

@@ -32,7 +32,7 @@ Partial Public Class Form1
     End Sub
 
 
-    Private Sub create_read_file_info(Optional ByVal dummy_flag As Boolean = False)
+    Private Sub create_read_file_info(Optional ByVal count_only As Boolean = False)
 
         Dim folder_path As String = Me.TextBox3.Text
         If (Not System.IO.Directory.Exists(folder_path)) Then
@@ -42,7 +42,7 @@ Partial Public Class Form1
 
         Dim img_count = (RESULT_WIDTH \ RESULT_W) * (RESULT_HEIGHT \ RESULT_H)
         ' Count only. No list, track bar or mosaic state changes.
-        If dummy_flag Then
+        If count_only Then
 
             '枚数を表示 必要枚数以上あれば問題なし
             Me.Label1.Text = "ファイル数確認中"
@@ -423,17 +423,17 @@ Partial Public Class Form1
             Return
         End If
 
-        Dim cc As Button
+        Dim btn As Button
         ' The track bar shares this handler. It loads its own value and then acts like Button9,
         ' moving nothing and only redrawing.
         If (sender.GetType.Name = "TrackBar") Then
             spin_idx = Me.TrackBar1.Value
-            cc = Me.Button9
+            btn = Me.Button9
         Else
-            cc = CType(sender, Button)
+            btn = CType(sender, Button)
         End If
 
-        Select Case cc.Name
+        Select Case btn.Name
             Case "Button7"
                 spin_idx -= 1
             Case "Button8"
@@ -871,10 +871,9 @@ Partial Public Class Form1
                                      ByVal fname As String) As System.Drawing.Bitmap
 
         create_cache_path(fname)
-        ' CheckBox9 is passed through as get_thumbnail_image's no-expansion flag. The PNG
+        ' CheckBox9 is passed through as get_thumbnail_image's keep_aspect flag. The PNG
         ' overwrites any existing file.
-        Dim no_expansion = CheckBox9.Checked
-        Dim bmp As Bitmap = CType(get_thumbnail_image(original, thumb_size, no_expansion), Bitmap)
+        Dim bmp As Bitmap = CType(get_thumbnail_image(original, thumb_size, CheckBox9.Checked), Bitmap)
         bmp.Save(fname, System.Drawing.Imaging.ImageFormat.Png)
 
         Return bmp

@@ -115,13 +115,13 @@ Module Module1
 
     End Function
 
-    Public Function get_thumbnail_image(ByVal orig As Image, ByVal thumb_size As Integer, Optional ByVal width_height_enabled As Boolean = False) As Image
+    Public Function get_thumbnail_image(ByVal orig As Image, ByVal thumb_size As Integer, Optional ByVal keep_aspect As Boolean = False) As Image
         Dim w, h As Integer
         Dim bmp As Bitmap
         Dim g As Graphics
         ' With the flag set, the longer side becomes thumb_size: 800x600 with 100 gives 100x75. A
         ' square image takes the else branch with the same result.
-        If width_height_enabled Then
+        If keep_aspect Then
             '幅と高さの大きい方がthumb_sizeに等しくなるようにする
             If orig.Width > orig.Height Then
                 w = thumb_size
