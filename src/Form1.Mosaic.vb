@@ -34,7 +34,7 @@ Partial Public Class Form1
     Private thumb_result_save As Boolean
     Private error_message As String
     Private bmp_result_lock As New Object
-    Private DispMessageMarshaler As DispMessageDelegate = AddressOf disp_mesasge
+    Private DispMessageMarshaler As DispMessageDelegate = AddressOf disp_message
     Private SetBmpResultMarshaler As SetBmpResultDelegate = AddressOf Set_bmp_result
     Private EnableCreateButtonMarshaler As EnableCreateButtonDelegate = AddressOf Enable_Create_Button
     Private WriteThumbResultMarshaler As WriteThumbResultDelegate = AddressOf write_thumb_result
@@ -488,7 +488,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub Button22_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button22.Click '原画をクリアします
-        clear_orginal_kaiga()
+        clear_original_kaiga()
     End Sub
 
     Private Sub Button26_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button26.Click '原画の色数を表示します

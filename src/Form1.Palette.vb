@@ -73,7 +73,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub Button2_Click_1(sender As System.Object, e As System.EventArgs) Handles Button2.Click
+    Private Sub Button2_Click(sender As System.Object, e As System.EventArgs) Handles Button2.Click
         ' A second click while the scan runs is a stop request. The button stays disabled until
         ' the worker calls Enable_Pallet_Button.
         If CheckBox11.Checked Then
@@ -108,7 +108,7 @@ Partial Public Class Form1
 
 
 #Region "画像のクリア"
-    Private Sub Button5_Click_1(sender As System.Object, e As System.EventArgs) Handles Button5.Click
+    Private Sub Button5_Click(sender As System.Object, e As System.EventArgs) Handles Button5.Click
         slide_fname = Nothing
         pic_ht.Clear()
         clear_result()

@@ -9,7 +9,7 @@ Partial Public Class Form1
     '結果を表示
     Public Sub Set_bmp_result(ByVal msg As String)
 
-        disp_mesasge(msg)
+        disp_message(msg)
         If (bmp_result IsNot Nothing) Then
 
             Me.PictureBox3.Refresh()
@@ -25,7 +25,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Public Sub disp_mesasge(ByVal msg As String)
+    Public Sub disp_message(ByVal msg As String)
         Me.Label1.Text = msg
         Me.Label1.Refresh()
 
@@ -537,7 +537,7 @@ Partial Public Class Form1
         End If
 
     End Sub
-    Public Sub clear_orginal_kaiga()
+    Public Sub clear_original_kaiga()
 
         If (Me.PictureBox5.Image IsNot Nothing) Then
             Me.PictureBox5.Image.Dispose()
