@@ -85,7 +85,7 @@ Partial Public Class Form1
     ''' Returns True on failure, as the callers expect. A failed GetPixel is reported but matching
     ''' still continues with the colour left in art_color.
     ''' </summary>
-    Public Function get_art_pixel(ByVal x As Integer, ByVal y As Integer, ByRef art_color As Color, ByRef pic_color As Color, ByRef fname As String)
+    Public Function get_art_pixel(ByVal x As Integer, ByVal y As Integer, ByRef art_color As Color, ByRef pic_color As Color, ByRef fname As String) As Boolean
         Dim error_flag As Boolean = False
         Try
             art_color = src_bmp.GetPixel(x, y)

@@ -334,7 +334,7 @@ Partial Public Class Form1
     ''' ht is cleared and refilled with a pixel count per colour. Colours that differ only in alpha
     ''' count as distinct.
     ''' </summary>
-    Private Function get_color_info(ByVal bmp As Bitmap, ByRef ht As Hashtable)
+    Private Function get_color_info(ByVal bmp As Bitmap, ByRef ht As Hashtable) As Integer
         Dim w As Integer = bmp.Width
         Dim h As Integer = bmp.Height
         Dim color_count As Integer = 0
@@ -356,7 +356,7 @@ Partial Public Class Form1
     ''' <summary>
     ''' A colour found in several bitmaps is counted once. Nothing or an empty array gives 0.
     ''' </summary>
-    Private Function get_color_sum(ByVal bmp_arr As Bitmap())
+    Private Function get_color_sum(ByVal bmp_arr As Bitmap()) As Integer
         If bmp_arr Is Nothing Then
             Return 0
         End If
@@ -386,7 +386,7 @@ Partial Public Class Form1
         Return color_count
     End Function
 
-    Private Function get_color_sum(ByVal bmp As Bitmap)
+    Private Function get_color_sum(ByVal bmp As Bitmap) As Integer
         If bmp Is Nothing Then
             Return 0
         End If
